@@ -1,9 +1,11 @@
 Public Class frmMain
-    Private Const URLAccessRuntime32 As String = "https://setup-server.example/downloads/32Bit/accessruntime_4288-1001_x86_de-de.exe"
-    Private Const URLAccessRuntime64 As String = "https://setup-server.example/downloads/64Bit/accessruntime_4288-1001_x64_de-de.exe"
+    ' The setting SETUP_SERVER replaces the setup server
+    Private Shared ReadOnly SetupServer As String = If(Environ("SETUP_SERVER"), "https://setup-server.example")
+    Private Shared ReadOnly URLAccessRuntime32 As String = SetupServer & "/downloads/32Bit/accessruntime_4288-1001_x86_de-de.exe"
+    Private Shared ReadOnly URLAccessRuntime64 As String = SetupServer & "/downloads/64Bit/accessruntime_4288-1001_x64_de-de.exe"
 
-    Private Const URL_SETUP_32 As String = "https://setup-server.example/downloads/32Bit/setup32.exe"
-    Private Const URL_SETUP_64 As String = "https://setup-server.example/downloads/64Bit/setup64.exe"
+    Private Shared ReadOnly URL_SETUP_32 As String = SetupServer & "/downloads/32Bit/setup32.exe"
+    Private Shared ReadOnly URL_SETUP_64 As String = SetupServer & "/downloads/64Bit/setup64.exe"
 
 
     Dim strTempPath = Environ("Temp")
