@@ -262,7 +262,8 @@ Public Class frmMain
                 End If
             ElseIf OS_Bit = "32" Then
                 OS_Bit_Access = "32"
-            Else
+            End If
+        Else
                 If MsgBox("MS-Access konnte nicht installiert werden, " & vbNewLine &
                           "weil wahrschein eine alte MS-Access Version auf dem Rechner gefunden wurde." & _
                           "Deshalb kann die Installation nicht fortgesetzt werden." & _
@@ -280,7 +281,6 @@ Public Class frmMain
                     Application.Exit()
                     Exit Sub
                 End If
-            End If
         End If
 
         'Download Telralin.exe from internet

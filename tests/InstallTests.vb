@@ -45,6 +45,14 @@ Public Class InstallTests
     End Sub
 
     <Fact>
+    Public Sub OldAccessStops()
+        SetWindows("AMD64", "Access.Application.14")
+        Assert.Equal({"Hinweis"}, ClickGetTheApp("No"))
+        Assert.Empty(StandInLines())
+        Assert.Contains("Abbruch (ohne Infos)", LogLines().Last())
+    End Sub
+
+    <Fact>
     Public Sub FailedDownloadStartsNothing()
         SetWindows("AMD64")
         Dim strServed = Environ("Temp") & "/../www/downloads/64Bit/accessruntime_4288-1001_x64_de-de.exe"
