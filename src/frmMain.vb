@@ -111,7 +111,7 @@ Public Class frmMain
                 Case 13
                     Return "2010"
                 Case 14
-                    Return "2011"
+                    Return "2010"
                 Case 15
                     Return "2013"
                 Case 16
@@ -146,6 +146,7 @@ Public Class frmMain
 
         Dim strTempPath As String = Environ("Temp")
         ProgBar.Visible = True
+        cmdStart.Enabled = False
 
         'Logdatei anlegen und öffnen
         Dim objLogWriter As System.IO.StreamWriter = _
@@ -213,6 +214,16 @@ Public Class frmMain
                 If InStr(regval, "86") <> 0 Then
                     objLogWriter.WriteLine(Now & " " & "32 Bit Access auf 64 Bit Windows gefunden!!!")
                     OS_Bit_Access = "32"
+                    Try
+                        _Downloader = New WebFileDownloader()
+                        _Downloader.DownloadFileWithProgress(URLAccessRuntime32, strTempPath & GetFileNameFromURL(URLAccessRuntime32))
+                    Catch ex As Exception
+                        objLogWriter.WriteLine(Now & " " & "Fehler beim runterladen von Access 32 Bit: " & ex.Message)
+                        objLogWriter.Close()
+                        MessageBox.Show("Error: " + ex.Message)
+                        Application.Exit()
+                        Exit Sub
+                    End Try
                 Else
                     objLogWriter.WriteLine(Now & " " & "64 Bit Access herunterladen...")
                     OS_Bit_Access = "64"
@@ -355,7 +366,7 @@ Public Class frmMain
         Me.Visible = False
 
         'Start Obvovio.accde
-        If OS_Bit_Access = "64" Then
+        If OS_Bit_Access = "64" Or OS_Bit = "32" Then
             SetupFile = "C:\Program Files\OBVOVIO\BIN\obvovio.accde"
         Else
             SetupFile = "C:\Program Files (x86)\OBVOVIO\BIN\obvovio.accde"

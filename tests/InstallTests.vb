@@ -2,13 +2,21 @@ Public Class InstallTests
     <Fact>
     Public Sub Install64BitWithoutAccess()
         SetWindows("AMD64")
-        Assert.Empty(ClickGetTheApp())
+        Assert.Empty(ClickGetTheApp(blnClickAgain:=True))
         Dim ran = StandInLines("obvovio.accde")
         Assert.Equal(3, ran.Length)
         Assert.EndsWith("\accessruntime_4288-1001_x64_de-de.exe ", ran(0))
         Assert.EndsWith("\setup64.exe /VerySilent", ran(1))
         Assert.EndsWith("C:\Program Files\OBVOVIO\BIN\obvovio.accde ", ran(2))
         Assert.EndsWith("OBVOVIO Installation erfolgreich durchgeführt!", LogLines().Last())
+
+        ' Access that left no class key, at an x86 path: the x86 runtime
+        SetWindows("AMD64", Nothing, "C:\Program Files (x86)\Microsoft Office\root\Office16\")
+        Assert.Empty(ClickGetTheApp())
+        ran = StandInLines("obvovio.accde")
+        Assert.Equal(3, ran.Length)
+        Assert.EndsWith("\accessruntime_4288-1001_x86_de-de.exe ", ran(0))
+        Assert.EndsWith("\setup32.exe /VerySilent", ran(1))
     End Sub
 
     <Fact>
@@ -19,7 +27,7 @@ Public Class InstallTests
         Assert.Equal(3, ran.Length)
         Assert.EndsWith("\accessruntime_4288-1001_x86_de-de.exe ", ran(0))
         Assert.EndsWith("\setup32.exe /VerySilent", ran(1))
-        Assert.EndsWith("C:\Program Files (x86)\OBVOVIO\BIN\obvovio.accde ", ran(2))
+        Assert.EndsWith("C:\Program Files\OBVOVIO\BIN\obvovio.accde ", ran(2))
     End Sub
 
     <Fact>
