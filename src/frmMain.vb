@@ -16,9 +16,7 @@ Public Class frmMain
         Application.EnableVisualStyles()
 
         Application.DoEvents()
-        Dim startupForm As frmMain
-        startupForm = New frmMain()
-        Application.Run(startupForm)
+        Application.Run(New frmMain())
         Application.Exit()
 
 
@@ -50,7 +48,7 @@ Public Class frmMain
 
     End Function
 
-    Private Sub _Downloader_FileDownloadSizeObtained(ByVal iFileSize As Long) Handles [_Downloader].FileDownloadSizeObtained
+    Private Sub _Downloader_FileDownloadSizeObtained(ByVal iFileSize As Long) Handles _Downloader.FileDownloadSizeObtained
         ' Reset the progress bar to 0
         ProgBar.Value = 0
         ' Set the maximum value of the progress bar
@@ -58,17 +56,17 @@ Public Class frmMain
         ProgBar.Maximum = Convert.ToInt32(iFileSize)
     End Sub
 
-    Private Sub _Downloader_FileDownloadComplete() Handles [_Downloader].FileDownloadComplete
+    Private Sub _Downloader_FileDownloadComplete() Handles _Downloader.FileDownloadComplete
         ' Download has finished, set the progress bar to its maximum value
         ProgBar.Value = ProgBar.Maximum
     End Sub
 
-    Private Sub _Downloader_FileDownloadFailed(ByVal ex As System.Exception) Handles [_Downloader].FileDownloadFailed
+    Private Sub _Downloader_FileDownloadFailed(ByVal ex As System.Exception) Handles _Downloader.FileDownloadFailed
         ' An error has occured, inform the user
         MessageBox.Show("An error has occured during download: " + ex.Message)
     End Sub
 
-    Private Sub _Downloader_AmountDownloadedChanged(ByVal iNewProgress As Long) Handles [_Downloader].AmountDownloadedChanged
+    Private Sub _Downloader_AmountDownloadedChanged(ByVal iNewProgress As Long) Handles _Downloader.AmountDownloadedChanged
         ProgBar.Value = Convert.ToInt32(iNewProgress)
         ' Let the form redraw itslef so the download progress bar gets updated
         Application.DoEvents()
@@ -139,7 +137,7 @@ Public Class frmMain
         Return CInt(tmp.Trim())
     End Function
 
-    Sub cmdStart_Click(ByVal sender As [Object], ByVal e As EventArgs) Handles cmdStart.Click
+    Sub cmdStart_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdStart.Click
 
         Dim OS_Bit As String
         Dim OS_Bit_Access As String = "unknown"
@@ -345,7 +343,6 @@ Public Class frmMain
         Dim SETUP As System.Diagnostics.Process
         Dim SetupFile As String
 
-        SETUP = New System.Diagnostics.Process
         If OS_Bit_Access = "32" Then
             objLogWriter.WriteLine(Now & " " & "TelraLin 32 Bit durchführen...")
             TextBox2.Text = TextBox2.Text & vbNewLine & "Starte die Programm-Installation 32 Bit..."
