@@ -273,23 +273,23 @@ Public Class frmMain
                 OS_Bit_Access = "32"
             End If
         Else
-                If MsgBox("MS-Access konnte nicht installiert werden, " & vbNewLine &
-                          "weil wahrschein eine alte MS-Access Version auf dem Rechner gefunden wurde." & _
-                          "Deshalb kann die Installation nicht fortgesetzt werden." & _
-                          "Möchtest Du mehr Information bekommen, dann klicke auf 'Ja', mit 'nein' wird das Propgramm beendet.",
-                          MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Hinweis") = MsgBoxResult.Yes Then
-                    objLogWriter.WriteLine(Now & " " & "Abbruch (mit Infos)  weil Access nicht installiert werden konnte! ")
-                    objLogWriter.Close()
-                    Process.Start("https://www.setup-server.example/support/faq")
-                    Application.Exit()
-                    Exit Sub
-                Else
-                    objLogWriter.WriteLine(Now & " " & "Abbruch (ohne Infos)  weil Access nicht installiert werden konnte! ")
+            If MsgBox("MS-Access konnte nicht installiert werden, " & vbNewLine &
+                      "weil wahrschein eine alte MS-Access Version auf dem Rechner gefunden wurde." & _
+                      "Deshalb kann die Installation nicht fortgesetzt werden." & _
+                      "Möchtest Du mehr Information bekommen, dann klicke auf 'Ja', mit 'nein' wird das Propgramm beendet.",
+                      MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Hinweis") = MsgBoxResult.Yes Then
+                objLogWriter.WriteLine(Now & " " & "Abbruch (mit Infos)  weil Access nicht installiert werden konnte! ")
+                objLogWriter.Close()
+                Process.Start("https://www.setup-server.example/support/faq")
+                Application.Exit()
+                Exit Sub
+            Else
+                objLogWriter.WriteLine(Now & " " & "Abbruch (ohne Infos)  weil Access nicht installiert werden konnte! ")
 
-                    objLogWriter.Close()
-                    Application.Exit()
-                    Exit Sub
-                End If
+                objLogWriter.Close()
+                Application.Exit()
+                Exit Sub
+            End If
         End If
 
         'Download Telralin.exe from internet
@@ -371,5 +371,5 @@ Public Class frmMain
         SETUP = Process.Start(SetupFile)
         Application.Exit()
 
-        End Sub
+    End Sub
 End Class
